@@ -1,0 +1,96 @@
+Imports SolidWorks.Interop.sldworks
+Imports SolidWorks.Interop.swconst
+
+Partial Public Class CreateQRCodeInsertForm
+    ''フィールド
+    Dim swAddin As SwAddin
+    Dim swApp As SldWorks
+    Dim QRCodeText As String
+    Dim CodeSize As Double
+    Dim BMPFile As String
+    Dim SheetScale As Double
+    Dim Separater As Integer
+    Dim ModelSelectIndex As Integer
+    Dim swVer As Integer
+
+    ''フィールドは必要に応じて追加（※すべては無理！）
+
+    Private Sub Form_Ins_KeyDown(sender As Object, e As KeyEventArgs) Handles Me.KeyDown
+        ''エスケープボタンでフォームを閉じる
+        If e.KeyData = Keys.Escape Then
+            ' Escape closes the prompt, and marking the key handled stops it from being processed
+            ' any further.
+            e.Handled = True
+            Me.Close()
+        End If
+    End Sub
+
+    ''' <summary>
+    ''' With maximize and minimize turned off, the click prompt stays a small fixed window.
+    ''' </summary>
+    Private Sub Form_Ins_Load(sender As Object, e As EventArgs) Handles MyBase.Load
+        ''最大化・最小化の自重
+        Me.MaximizeBox = False
+        Me.MinimizeBox = False
+    End Sub
+
+    ''新しいコンストラクタを作成
+    Sub New(ByVal swApp As SldWorks, ByVal QRCodeText As String, ByVal CodeSize As Double, ByVal SheetScale As Double, ByVal swAddin As SwAddin, ByVal Separater As Integer, ByVal ModelSelectIndex As Integer)
+        InitializeComponent()
+
+        ''ローカル変数の初期化
+        Me.swApp = swApp
+        Me.QRCodeText = QRCodeText
+        Me.BMPFile = Me.BMPFile
+        Me.CodeSize = CodeSize
+        Me.SheetScale = SheetScale
+        Me.swAddin = swAddin
+        Me.Separater = Separater
+        Me.ModelSelectIndex = ModelSelectIndex
+
+    End Sub
+
+    ''' <summary>
+    ''' Declared WithEvents so this form can handle the mouse events of the drawing view.
+    ''' </summary>
+    Public WithEvents msMouse As Mouse
+
+    ''' <summary>
+    ''' Each of these notify handlers closes the prompt when the document is destroyed, closed,
+    ''' opened, created or saved, so a pending insert click cannot land on a different document.
+    ''' </summary>
+    Private Function Fc_DestroyNotify(ByVal DestroyType As Integer) As Integer
+        ''フォーム閉じる
+        Me.Close()
+    End Function
+
+    Private Function Adoc_FileCloseNotify() As Integer
+        ''フォーム閉じる
+        Me.Close()
+    End Function
+
+    Private Function Fo_FileOpenPreNotify(ByVal Filename As String) As Integer
+        ''フォーム閉じる
+        Me.Close()
+    End Function
+
+    Private Function Fn_FileNewPreNotify(ByVal DocType As Integer, ByVal Templatename As String) As Integer
+        ''フォーム閉じる
+        Me.Close()
+    End Function
+
+    Private Function Fs_FileSaveAsNotify2(ByVal Filename As String) As Integer
+        ''フォーム閉じる
+        Me.Close()
+    End Function
+
+    Private Function Fs_FileSaveNotify(ByVal Filename As String) As Integer
+        ''フォーム閉じる
+        Me.Close()
+    End Function
+
+    Private Sub AttachEventHandlers()
+        AttachSWEvents()
+    End Sub
+
+End Class
