@@ -556,14 +556,7 @@ Public Class CreateQRCodeForm
         Dim QRText As String = ""
         If FormLoadFlag = False Then
             If ListView1.Items.Count > 0 Then
-                For i As Integer = 0 To ListView1.Items.Count - 1
-                    If i = 0 Then
-                        QRText = ListView1.Items(i).SubItems(1).Text
-                    Else
-                        QRText = QRText & TranseSeparater(SettingData.Separater) & ListView1.Items(i).SubItems(1).Text
-
-                    End If
-                Next
+                QRText = ListValuesText()
                 ' The text is empty only when every value is empty and the separator adds nothing,
                 ' e.g. a single row with a blank value. Because this runs on each paint, the
                 ' message reappears on every repaint while that holds.
@@ -584,6 +577,89 @@ Public Class CreateQRCodeForm
         FormLoadFlag = False
     End Sub
 
+
+    ''' <summary>The value column joined in list order with the chosen separator.</summary>
+    Private Function ListValuesText() As String
+        Dim QRText As String = ""
+        For i As Integer = 0 To ListView1.Items.Count - 1
+            If i = 0 Then
+                QRText = ListView1.Items(i).SubItems(1).Text
+            Else
+                QRText = QRText & TranseSeparater(SettingData.Separater) & ListView1.Items(i).SubItems(1).Text
+
+            End If
+        Next
+        Return QRText
+    End Function
+
+    ''' <summary>
+    ''' The dialog's start, on Shown: the saved settings go into the controls, the drawing's
+    ''' referenced models into the model list, then the values are listed and the preview drawn.
+    ''' </summary>
+    Private Sub Form1_Load(sender As Object, e As EventArgs)
+        Dim Flag As Boolean
+
+        FormLoadFlag = True
+        PropNameSetting = QRCodeSettings(PropSettingPath, Flag)
+        If Flag = True Then
+            MessageBox.Show(PropSettingPath & "の読み込みに失敗しました。", "図面QRコード作成ツール")
+            Me.Close()
+            Exit Sub
+        End If
+        If System.IO.File.Exists(XMLFilePath) Then
+            SettingData = XMLDeserialze(Of SettingDataClass)(XMLFilePath)
+        End If
+        If SettingData Is Nothing Then
+            SettingData = New SettingDataClass
+            SettingData.CodeSize = 10
+        End If
+
+        ' The separator's handler clears FormLoadFlag, so it runs while the list is still empty.
+        CmbB_Separater.Items.AddRange(SeparaterStrArray)
+        CmbB_Separater.SelectedIndex = SettingData.Separater
+        FormLoadFlag = True
+        NumericUpDown1.Value = SettingData.CodeSize
+        If SettingData.PropertyType = enumPropertyType.EnumPropertyType_ConfigurationProperty Then
+            RB_Config.Checked = True
+        Else
+            RB_CustumInfo.Checked = True
+        End If
+        ' Checking RB_Draw locks the model list and the type; with no models listed yet, its
+        ' handler reads no values.
+        If SettingData.PropertySource = enumPropertySource.EnumPropertySource_3DModel Then
+            RB_3D.Checked = True
+        Else
+            RB_Draw.Checked = True
+        End If
+
+        GetReferencedModels(swApp, swApp.ActiveDoc, ModelNames, ConfigNames, ModelDocs_3D)
+        G_ModelDocs_3D = ModelDocs_3D
+        G_ConfigNames = ConfigNames
+        InsetListBox_3D(ModelNames, SettingData.PropertyType)
+        FormLoadFlag = False
+        ListViewReset()
+    End Sub
+
+    ''' <summary>
+    ''' QRコード挿入: saves the settings, closes the dialog and opens the click prompt, which
+    ''' inserts the code of the text the preview shows.
+    ''' </summary>
+    Private Sub Btn_Exec_Click(sender As Object, e As EventArgs)
+        Dim QRText As String = ListValuesText()
+        If QRText = "" Then
+            MessageBox.Show("設定プロパティ名が1つでその値が空のため、QRコードは表示できません。", "図面QRコード作成ツール")
+            Exit Sub
+        End If
+        SettingData.CodeSize = NumericUpDown1.Value
+        XMLSerialize(XMLFilePath, SettingData)
+        _QRCodeText = QRText
+        Me.Close()
+
+        Dim frm As New CreateQRCodeInsertForm(swApp, _QRCodeText, SettingData.CodeSize, _SheetScale, swAddin, SettingData.Separater, ModelSelectIndex)
+        swAddin.frmObj1 = frm
+        frm.TopMost = True
+        frm.Show()
+    End Sub
 
     Private Sub ListB_3DModel_SelectedIndexChanged(sender As Object, e As EventArgs) Handles ListB_3DModel.SelectedIndexChanged
         Dim Model As SolidWorks.Interop.sldworks.ModelDoc2

@@ -12,6 +12,9 @@ Partial Public Class CreateQRCodeInsertForm
     Dim Separater As Integer
     Dim ModelSelectIndex As Integer
     Dim swVer As Integer
+    Dim bc1 As New DotNetBarcode
+    Dim WithEvents swAppEvents As SldWorks
+    Dim WithEvents swDrawEvents As DrawingDoc
 
     ''フィールドは必要に応じて追加（※すべては無理！）
 
@@ -32,6 +35,7 @@ Partial Public Class CreateQRCodeInsertForm
         ''最大化・最小化の自重
         Me.MaximizeBox = False
         Me.MinimizeBox = False
+        AttachEventHandlers()
     End Sub
 
     ''新しいコンストラクタを作成
@@ -59,32 +63,32 @@ Partial Public Class CreateQRCodeInsertForm
     ''' Each of these notify handlers closes the prompt when the document is destroyed, closed,
     ''' opened, created or saved, so a pending insert click cannot land on a different document.
     ''' </summary>
-    Private Function Fc_DestroyNotify(ByVal DestroyType As Integer) As Integer
+    Private Function Fc_DestroyNotify(ByVal DestroyType As Integer) As Integer Handles swDrawEvents.DestroyNotify2
         ''フォーム閉じる
         Me.Close()
     End Function
 
-    Private Function Adoc_FileCloseNotify() As Integer
+    Private Function Adoc_FileCloseNotify() As Integer Handles swAppEvents.FileCloseNotify
         ''フォーム閉じる
         Me.Close()
     End Function
 
-    Private Function Fo_FileOpenPreNotify(ByVal Filename As String) As Integer
+    Private Function Fo_FileOpenPreNotify(ByVal Filename As String) As Integer Handles swAppEvents.FileOpenPreNotify
         ''フォーム閉じる
         Me.Close()
     End Function
 
-    Private Function Fn_FileNewPreNotify(ByVal DocType As Integer, ByVal Templatename As String) As Integer
+    Private Function Fn_FileNewPreNotify(ByVal DocType As Integer, ByVal Templatename As String) As Integer Handles swAppEvents.FileNewPreNotify
         ''フォーム閉じる
         Me.Close()
     End Function
 
-    Private Function Fs_FileSaveAsNotify2(ByVal Filename As String) As Integer
+    Private Function Fs_FileSaveAsNotify2(ByVal Filename As String) As Integer Handles swDrawEvents.FileSaveAsNotify2
         ''フォーム閉じる
         Me.Close()
     End Function
 
-    Private Function Fs_FileSaveNotify(ByVal Filename As String) As Integer
+    Private Function Fs_FileSaveNotify(ByVal Filename As String) As Integer Handles swDrawEvents.FileSaveNotify
         ''フォーム閉じる
         Me.Close()
     End Function
@@ -92,5 +96,46 @@ Partial Public Class CreateQRCodeInsertForm
     Private Sub AttachEventHandlers()
         AttachSWEvents()
     End Sub
+
+    ''' <summary>
+    ''' Joins the mouse of the drawing's active view and the notifications of the drawing and the
+    ''' application to their handlers above.
+    ''' </summary>
+    Private Sub AttachSWEvents()
+        swDrawEvents = swApp.ActiveDoc
+        msMouse = swDrawEvents.ActiveView.GetMouse()
+        swAppEvents = swApp
+    End Sub
+
+    Private Sub DetachSWEvents() Handles Me.FormClosed
+        msMouse = Nothing
+        swDrawEvents = Nothing
+        swAppEvents = Nothing
+    End Sub
+
+    ''' <summary>
+    ''' The click on the sheet: the code of the text is drawn into an image file, inserted there as
+    ''' a picture CodeSize mm square, and the prompt closes.
+    ''' </summary>
+    Private Function msMouse_MouseSelectNotify(ByVal Ix As Integer, ByVal Iy As Integer, ByVal X As Double, ByVal Y As Double, ByVal Z As Double) As Integer Handles msMouse.MouseSelectNotify
+        Dim swModel As ModelDoc2 = swApp.ActiveDoc
+        Dim swPicture As SketchPicture
+
+        BMPFile = System.IO.Path.Combine(System.IO.Path.GetTempPath(), "Pririmex_CreateQRCode.bmp")
+        Using Bmp As New Bitmap(300, 300)
+            Using g As Graphics = Graphics.FromImage(Bmp)
+                g.Clear(Color.White)
+                bc1.WriteBar(QRCodeText, 0, 0, Bmp.Width, Bmp.Height, g)
+            End Using
+            Bmp.Save(BMPFile, System.Drawing.Imaging.ImageFormat.Bmp)
+        End Using
+
+        swPicture = swModel.SketchManager.InsertSketchPicture2(BMPFile, True)
+        If swPicture Is Nothing = False Then
+            swPicture.SetSize(CodeSize / 1000, CodeSize / 1000, True)
+            swPicture.SetOrigin(X, Y)
+        End If
+        Me.Close()
+    End Function
 
 End Class

@@ -17,6 +17,31 @@ Partial Public Class CreateQRCodePorpertyForm
     End Sub
 
     ''' <summary>
+    ''' Lists the names that can be chosen, from the drawing and from each referenced model's file
+    ''' and configuration, without repeats, and the names already chosen, in their order.
+    ''' </summary>
+    Private Sub CreateQRCodePorpertyForm_Load(sender As Object, e As EventArgs) Handles Me.Load
+        Dim AllPropNames() As String = Nothing
+        Dim PropValues() As String = Nothing
+
+        AddPropNames(AllPropNames, GetPropNames(swApp.ActiveDoc, "", PropValues))
+        If G_ModelDocs_3D Is Nothing = False Then
+            For i As Integer = 0 To G_ModelDocs_3D.Length - 1
+                If G_ModelDocs_3D(i) Is Nothing = False Then
+                    AddPropNames(AllPropNames, GetPropNames(G_ModelDocs_3D(i), "", PropValues))
+                    AddPropNames(AllPropNames, GetPropNames(G_ModelDocs_3D(i), G_ConfigNames(i), PropValues))
+                End If
+            Next
+        End If
+        If AllPropNames Is Nothing = False Then
+            ListA_InsertProps.Items.AddRange(AllPropNames)
+        End If
+        If PropNameSetting Is Nothing = False AndAlso PropNameSetting.PropNames Is Nothing = False Then
+            ListB_InsertProps.Items.AddRange(PropNameSetting.PropNames)
+        End If
+    End Sub
+
+    ''' <summary>
     ''' Swaps the selected item with the one above it by rebuilding the list, then keeps the same
     ''' item selected. For example, [A,B,C] with C selected becomes [A,C,B], and the selection moves
     ''' to index 1. Nothing happens when there is no selection (-1) or the first item is selected.

@@ -79,6 +79,36 @@ Module Module_SWDrawQRCode
     End Function
 
     ''' <summary>
+    ''' Lists the models that the drawing's views reference, one entry a model/configuration pair
+    ''' in view order, with each model's open document (Nothing where it isn't loaded).
+    ''' </summary>
+    Public Sub GetReferencedModels(ByVal swApp As SldWorks, ByVal swDraw As DrawingDoc, ByRef ModelNames() As String, _
+                                   ByRef ConfigNames() As String, ByRef ModelDocs_3D() As ModelDoc2)
+        Dim swView As SolidWorks.Interop.sldworks.View
+        Dim ModelName, ConfigName As String
+        Dim Count As Integer = -1
+        Dim Errors, Warnings As Integer
+
+        ' The first view is the sheet itself, which references no model.
+        swView = swDraw.GetFirstView
+        While swView Is Nothing = False
+            ModelName = swView.GetReferencedModelName
+            ConfigName = swView.ReferencedConfiguration
+            If ModelName <> "" AndAlso SearchConfig(ConfigName, ConfigNames, ModelName, ModelNames) = False Then
+                Count += 1
+                ReDim Preserve ModelNames(0 To Count)
+                ReDim Preserve ConfigNames(0 To Count)
+                ReDim Preserve ModelDocs_3D(0 To Count)
+                ModelNames(Count) = ModelName
+                ConfigNames(Count) = ConfigName
+                ModelDocs_3D(Count) = swApp.OpenDoc6(ModelName, GetSWDocumentType(ModelName), swOpenDocOptions_e.swOpenDocOptions_Silent, _
+                                                     ConfigName, Errors, Warnings)
+            End If
+            swView = swView.GetNextView
+        End While
+    End Sub
+
+    ''' <summary>
     ''' A missing file gives an empty settings object with ErrFlag False. A file that cannot be
     ''' opened gives Nothing with ErrFlag True.
     ''' </summary>
@@ -257,3 +287,23 @@ Public Class SettingDataClass
     Public CodeSize As Double
     Public Separater As Integer
 End Class
+
+''' <summary>SettingDataClass.PropertySource: 0 reads the drawing, as GetPropName_Value does.</summary>
+Public Enum enumPropertySource
+    EnumPropertySource_2DDrawing = 0
+    EnumPropertySource_3DModel = 1
+End Enum
+
+''' <summary>SettingDataClass.PropertyType: 0 reads the file-level properties.</summary>
+Public Enum enumPropertyType
+    EnumPropertyType_UserDefinedProperty = 0
+    EnumPropertyType_ConfigurationProperty = 1
+End Enum
+
+''' <summary>SettingDataClass.Separater, in step with CreateQRCodeForm.SeparaterStrArray.</summary>
+Public Enum enumSeparater
+    enumSeparater_Comma = 0
+    enumSeparater_SemiColon = 1
+    enumSeparater_HalfSpace = 2
+    enumSeparater_Tab = 3
+End Enum
