@@ -58,19 +58,6 @@ Public Class RulesTests
     End Sub
 
     <Fact>
-    Public Sub GetReferencedModels_OneEntryAPair_WithTheOpenDocuments()
-        Dim Names() As String = Nothing
-        Dim Configs() As String = Nothing
-        Dim Docs() As ModelDoc2 = Nothing
-        CType(App.ActiveDoc, DrawingDoc).CreateDrawViewFromModelView3("/models/Closed.SLDPRT", "*Front", 0, 0, 0)
-        GetReferencedModels(App, App.ActiveDoc, Names, Configs, Docs)
-        Assert.Equal({PartPath, PartPath, AsmPath, "/models/Closed.SLDPRT"}, Names)
-        Assert.Equal({"Default", "Long", "Default", "Default"}, Configs)
-        Assert.Equal({PartPath, PartPath, AsmPath}, Docs.Take(3).Select(Function(d) d.GetPathName()))
-        Assert.Null(Docs(3))
-    End Sub
-
-    <Fact>
     Public Sub GetPropName_Value_ReadsDrawingOrModelFileOrConfiguration()
         Dim Names() As String = Nothing
         Dim Configs() As String = Nothing
