@@ -7,6 +7,7 @@ Public Class CreateQRCodeForm
     Private swApp As SolidWorks.Interop.sldworks.SldWorks
     Dim bc1 As DotNetBarcode = New DotNetBarcode
     Private FormLoadFlag As Boolean
+    Private EmptyMessageShown As Boolean
     Public WithEvents msMouse As SolidWorks.Interop.sldworks.Mouse
     Public swVer As Integer
     Delegate Sub SetXYPos(ByVal x As Double, ByVal y As Double)
@@ -84,6 +85,7 @@ Public Class CreateQRCodeForm
             ' When the dialog returns no settings, the method stops and the list is left
             ' unchanged.
             PropNameSetting = frm.Settings
+            frm.Dispose()
             If PropNameSetting Is Nothing Then
                 Exit Sub
             End If
@@ -101,8 +103,12 @@ Public Class CreateQRCodeForm
             Else
                 SettingData.PropertyType = enumPropertyType.EnumPropertyType_ConfigurationProperty
             End If
-            ' -1 is passed through when no model row is selected.
+            ' -1 is passed through when no model row is selected. In user-defined mode the list
+            ' shows each file once, so the row is mapped to the file's first entry in ModelNames.
             Dim SelIndex As Integer = ListB_3DModel.SelectedIndex
+            If SelIndex >= 0 AndAlso SettingData.PropertyType = enumPropertyType.EnumPropertyType_UserDefinedProperty Then
+                SelIndex = Array.IndexOf(ModelNames, PressModelName(ModelNames)(SelIndex))
+            End If
             Try
                 Arraytmp = GetPropName_Value(SettingData, PropNameSetting, swApp, Model, _
                                             ModelNames, ConfigNames, ModelDocs_3D, SelIndex, ErrorFlag)
@@ -396,9 +402,14 @@ Public Class CreateQRCodeForm
             RB_Config.Enabled = True
             RB_CustumInfo.Enabled = True
             SettingData.PropertySource = enumPropertySource.EnumPropertySource_3DModel
-            ' In 3D mode the values are read for index 0, whatever row the list shows.
+            ' In 3D mode the values are read for the row the list shows, mapped as in
+            ' Btn_Settings_Click.
+            Dim SelIndex As Integer = ListB_3DModel.SelectedIndex
+            If SelIndex >= 0 AndAlso SettingData.PropertyType = enumPropertyType.EnumPropertyType_UserDefinedProperty Then
+                SelIndex = Array.IndexOf(ModelNames, PressModelName(ModelNames)(SelIndex))
+            End If
             Arraytmp = GetPropName_Value(SettingData, PropNameSetting, swApp, Model, _
-                                         ModelNames, ConfigNames, ModelDocs_3D, 0, ErrorFlag)
+                                         ModelNames, ConfigNames, ModelDocs_3D, SelIndex, ErrorFlag)
             If ErrorFlag = True Then
                 Exit Sub
             End If
@@ -463,19 +474,29 @@ Public Class CreateQRCodeForm
                     Modelname = ModelNames(ConfigSelIndex)
                     If ModelNames IsNot Nothing Then
                         For i As Integer = 0 To ModelNames.Length - 1
-                            If System.IO.Path.GetFileName(ModelNames(ConfigSelIndex)) = Modelname Then
+                            If ModelNames(i) = Modelname Then
                                 ConfigSelIndex = i
                                 Exit For
                             End If
                         Next
                     End If
                 End If
+            ElseIf ConfigSelIndex >= 0 Then
+                ' The old list showed each file once.
+                ConfigSelIndex = Array.IndexOf(ModelNames, PressModelName(ModelNames)(ConfigSelIndex))
             End If
 
             ' Rebuilding the list sets SelectedIndex to 0, which raises SelectedIndexChanged and
-            ' can load values once before the load below. The load below still uses
-            ' ConfigSelIndex, which was taken from the old list.
+            ' can load values once; the row of the same model is then selected again, and the
+            ' load below reads that model by ConfigSelIndex, now an index into ModelNames.
             InsetListBox_3D(ModelNames, SettingData.PropertyType)
+            If ConfigSelIndex >= 0 Then
+                If SettingData.PropertyType = enumPropertyType.EnumPropertyType_UserDefinedProperty Then
+                    ListB_3DModel.SelectedIndex = Array.IndexOf(PressModelName(ModelNames), ModelNames(ConfigSelIndex))
+                Else
+                    ListB_3DModel.SelectedIndex = ConfigSelIndex
+                End If
+            End If
             Model = swApp.ActiveDoc
             Arraytmp = GetPropName_Value(SettingData, PropNameSetting, swApp, Model, _
                                          ModelNames, ConfigNames, ModelDocs_3D, ConfigSelIndex, ErrorFlag)
@@ -558,12 +579,16 @@ Public Class CreateQRCodeForm
             If ListView1.Items.Count > 0 Then
                 QRText = ListValuesText()
                 ' The text is empty only when every value is empty and the separator adds nothing,
-                ' e.g. a single row with a blank value. Because this runs on each paint, the
-                ' message reappears on every repaint while that holds.
+                ' e.g. a single row with a blank value. The message shows once while that holds,
+                ' since closing it repaints the preview.
                 If QRText = "" Then
-                    MessageBox.Show("設定プロパティ名が1つでその値が空のため、QRコードは表示できません。", "図面QRコード作成ツール")
+                    If EmptyMessageShown = False Then
+                        EmptyMessageShown = True
+                        MessageBox.Show("設定プロパティ名が1つでその値が空のため、QRコードは表示できません。", "図面QRコード作成ツール")
+                    End If
                     Exit Sub
                 Else
+                    EmptyMessageShown = False
                     QRCodeout(e, QRText, PictureBox2)
                 End If
                 If FormLoadFlag = False Then

@@ -137,6 +137,7 @@ Public Class SwAddin
                 Expires = CType(regCDate.GetValue("99", My.Computer.Clock.LocalTime.ToString("yyyy'/'MM'/'dd HH':'mm':'ss")), String)
                 Dim span = (CDate(My.Computer.Clock.LocalTime.ToString("yyyy'/'MM'/'dd HH':'mm':'ss")) - Expires)
                 If span.TotalSeconds >= 0.5 And span.TotalSeconds <= 30 Then
+                    regCDate.Close()
                     Return False
                 End If
             End If
@@ -152,9 +153,11 @@ Public Class SwAddin
 
             If regCDate Is Nothing = False Then
                 regCDate.SetValue("99", My.Computer.Clock.LocalTime.ToString("yyyy'/'MM'/'dd HH':'mm':'ss"))
+                regCDate.Close()
             Else
                 Dim regist As RegistryKey = Registry.CurrentUser.CreateSubKey("Software\CKIT\" & PROGRAM_ID)
                 regist.SetValue("99", My.Computer.Clock.LocalTime.ToString("yyyy'/'MM'/'dd HH':'mm':'ss"))
+                regist.Close()
             End If
 
             Return False  ''アドイン組込中止
@@ -242,6 +245,7 @@ Public Class SwAddin
         frm.ShowDialog()
 
         Dim GetStr As String = frm.QRCodeText     ''フォームからのデータ取得(888/999:中止)
+        frm.Dispose()
     End Sub
 
     Public Sub PririmexLkcheck()

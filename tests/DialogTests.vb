@@ -22,6 +22,14 @@ Public Class DialogTests
 
         Dialog.RB_3D.Checked = True
         Assert.Equal({"DrawingNo=", "Material=SUS304", "Length="}, Rows(Dialog.ListView1))
+        ' Switching the type keeps the selected model, and Asm1 has no configuration values.
+        Dialog.ListB_3DModel.SelectedIndex = 1
+        Dialog.RB_Config.Checked = True
+        Assert.Equal("Asm1.SLDASM(Default)", Dialog.ListB_3DModel.SelectedItem)
+        Assert.Equal({"DrawingNo=", "Material=", "Length="}, Rows(Dialog.ListView1))
+        Dialog.RB_CustumInfo.Checked = True
+        Assert.Equal("Asm1.SLDASM", Dialog.ListB_3DModel.SelectedItem)
+        Assert.Equal({"DrawingNo=", "Material=SS400", "Length="}, Rows(Dialog.ListView1))
         Dialog.RB_Config.Checked = True
         Assert.Equal({"Part1.SLDPRT(Default)", "Part1.SLDPRT(Long)", "Asm1.SLDASM(Default)"}, Dialog.ListB_3DModel.Items.Cast(Of String)())
         Dialog.ListB_3DModel.SelectedIndex = 1
@@ -35,10 +43,15 @@ Public Class DialogTests
     Public Sub MainDialogStart_OneEmptyValue_ShowsMessageAndNoCode()
         Reset("Nothing")
         Dim Dialog As New CreateQRCodeForm(App, Addin, 0)
-        ' Under Mono every modal close repaints the preview, which shows its message again; hiding
-        ' the preview after the first one ends that.
-        Dim Shown As List(Of String) = Messages(Sub() Dialog.Show(), Sub() Dialog.PictureBox2.Visible = False)
-        Assert.Equal({"設定プロパティ名が1つでその値が空のため、QRコードは表示できません。"}, Shown.Distinct())
+        ' Under Mono every modal close repaints the preview; the message still shows once. A
+        ' second one hides the preview, which ends the run of them.
+        Dim Count As Integer = 0
+        Dim Shown As List(Of String) = Messages(Sub() Dialog.Show(),
+                                                Sub()
+                                                    Count += 1
+                                                    Dialog.PictureBox2.Visible = (Count < 2)
+                                                End Sub)
+        Assert.Equal({"設定プロパティ名が1つでその値が空のため、QRコードは表示できません。"}, Shown)
         Assert.Equal({"Nothing="}, Rows(Dialog.ListView1))
         Assert.Equal(BorderStyle.FixedSingle, Dialog.PictureBox2.BorderStyle)
         Dialog.Close()
@@ -80,6 +93,13 @@ Public Class DialogTests
         Assert.Equal({"DrawingNo"}, Chosen)
         Assert.Equal({"PropertyName=DrawingNo", "PropertyName=Length", "PropertyName=Material"}, File.ReadAllLines(PropSettingPath))
         Assert.Equal({"DrawingNo=A-100", "Length=", "Material="}, Rows(Dialog.ListView1))
+
+        ' The reload reads the model of the selected row: Asm1, listed once for a file.
+        Dialog.RB_3D.Checked = True
+        Dialog.ListB_3DModel.SelectedIndex = 1
+        WhenShown(Of CreateQRCodePorpertyForm)(Sub(f) f.Btn_Close.PerformClick())
+        Messages(Sub() Dialog.Btn_Settings.PerformClick())
+        Assert.Equal({"DrawingNo=", "Length=", "Material=SS400"}, Rows(Dialog.ListView1))
         Dialog.Close()
     End Sub
 
