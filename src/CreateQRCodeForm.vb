@@ -103,12 +103,8 @@ Public Class CreateQRCodeForm
             Else
                 SettingData.PropertyType = enumPropertyType.EnumPropertyType_ConfigurationProperty
             End If
-            ' -1 is passed through when no model row is selected. In user-defined mode the list
-            ' shows each file once, so the row is mapped to the file's first entry in ModelNames.
-            Dim SelIndex As Integer = ListB_3DModel.SelectedIndex
-            If SelIndex >= 0 AndAlso SettingData.PropertyType = enumPropertyType.EnumPropertyType_UserDefinedProperty Then
-                SelIndex = Array.IndexOf(ModelNames, PressModelName(ModelNames)(SelIndex))
-            End If
+            ' -1 is passed through when no model row is selected.
+            Dim SelIndex As Integer = ModelIndexOfRow(ListB_3DModel.SelectedIndex, SettingData.PropertyType)
             Try
                 Arraytmp = GetPropName_Value(SettingData, PropNameSetting, swApp, Model, _
                                             ModelNames, ConfigNames, ModelDocs_3D, SelIndex, ErrorFlag)
@@ -309,6 +305,17 @@ Public Class CreateQRCodeForm
     End Function
 
     ''' <summary>
+    ''' The ModelNames index of a row of the model list. In user-defined mode the list shows each
+    ''' file once, so the row maps to the file's first entry; -1 stays -1.
+    ''' </summary>
+    Private Function ModelIndexOfRow(ByVal Row As Integer, ByVal PropertyType As Integer) As Integer
+        If Row >= 0 AndAlso PropertyType = enumPropertyType.EnumPropertyType_UserDefinedProperty Then
+            Return Array.IndexOf(ModelNames, PressModelName(ModelNames)(Row))
+        End If
+        Return Row
+    End Function
+
+    ''' <summary>
     ''' An unknown ID gives an empty separator, so the values are joined with nothing between them.
     ''' </summary>
     Public Function TranseSeparater(ByVal SepID As Integer) As String
@@ -402,12 +409,8 @@ Public Class CreateQRCodeForm
             RB_Config.Enabled = True
             RB_CustumInfo.Enabled = True
             SettingData.PropertySource = enumPropertySource.EnumPropertySource_3DModel
-            ' In 3D mode the values are read for the row the list shows, mapped as in
-            ' Btn_Settings_Click.
-            Dim SelIndex As Integer = ListB_3DModel.SelectedIndex
-            If SelIndex >= 0 AndAlso SettingData.PropertyType = enumPropertyType.EnumPropertyType_UserDefinedProperty Then
-                SelIndex = Array.IndexOf(ModelNames, PressModelName(ModelNames)(SelIndex))
-            End If
+            ' In 3D mode the values are read for the row the list shows.
+            Dim SelIndex As Integer = ModelIndexOfRow(ListB_3DModel.SelectedIndex, SettingData.PropertyType)
             Arraytmp = GetPropName_Value(SettingData, PropNameSetting, swApp, Model, _
                                          ModelNames, ConfigNames, ModelDocs_3D, SelIndex, ErrorFlag)
             If ErrorFlag = True Then
@@ -481,9 +484,9 @@ Public Class CreateQRCodeForm
                         Next
                     End If
                 End If
-            ElseIf ConfigSelIndex >= 0 Then
+            Else
                 ' The old list showed each file once.
-                ConfigSelIndex = Array.IndexOf(ModelNames, PressModelName(ModelNames)(ConfigSelIndex))
+                ConfigSelIndex = ModelIndexOfRow(ConfigSelIndex, enumPropertyType.EnumPropertyType_UserDefinedProperty)
             End If
 
             ' Rebuilding the list sets SelectedIndex to 0, which raises SelectedIndexChanged and
