@@ -41,13 +41,13 @@ Module Module_SWDrawQRCode
         If swCustProp Is Nothing = False Then
             res = swCustProp.GetAll3(Names, types, PropValues, getResults, ConfigNames)
             If Names Is Nothing = False Then
-                ' Values from GetAll3 are dropped and rebuilt from Get6. Its fourth argument is
-                ' the evaluated text, so ValOut holds resolved values despite the variable names.
+                ' Values from GetAll3 are dropped and rebuilt from Get6, whose fourth argument is
+                ' the evaluated text.
                 PropValues = Nothing
                 For i = 0 To Names.Length - 1
-                    swCustProp.Get6(Names(i), True, ResolvedValOut, ValOut, resolved, linkToProp)
+                    swCustProp.Get6(Names(i), True, ValOut, ResolvedValOut, resolved, linkToProp)
                     ReDim Preserve PropValues(0 To i)
-                    PropValues(i) = ValOut
+                    PropValues(i) = ResolvedValOut
                 Next i
             End If
         End If
@@ -204,7 +204,7 @@ Module Module_SWDrawQRCode
         If Setting Is Nothing = True Then
             Return Nothing
         End If
-        If Setting.PropertySource = 0 Then
+        If Setting.PropertySource = enumPropertySource.EnumPropertySource_2DDrawing Then
             swModelExt = swModel.Extension
             ConfigName = ""
         Else
@@ -212,7 +212,7 @@ Module Module_SWDrawQRCode
                 Return Nothing
             End If
             swModelExt = ModelDocs_3D(ModelIdx).Extension
-            If Setting.PropertyType = 0 Then
+            If Setting.PropertyType = enumPropertyType.EnumPropertyType_UserDefinedProperty Then
                 ConfigName = ""
             Else
                 If ConfigNames Is Nothing = False Then
@@ -230,10 +230,10 @@ Module Module_SWDrawQRCode
         swCustProp = swModelExt.CustomPropertyManager(ConfigName)
         If PropNameSetting.PropNames Is Nothing = False Then
             For i = 0 To PropNameSetting.PropNames.Length - 1
-                swCustProp.Get6(PropNameSetting.PropNames(i), True, ResolvedValOut, ValOut, resolved, linkToProp)
+                swCustProp.Get6(PropNameSetting.PropNames(i), True, ValOut, ResolvedValOut, resolved, linkToProp)
                 Dim TempData As New PropNameValClass
                 TempData.Name = PropNameSetting.PropNames(i)
-                TempData.Value = ValOut
+                TempData.Value = ResolvedValOut
                 ReDim Preserve ReturnValue(0 To i)
                 ReturnValue(i) = TempData
                 TempData = Nothing
