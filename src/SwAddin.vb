@@ -168,9 +168,8 @@ Public Class SwAddin
             Return False
         End If
 
-        ' Document type 3 is drawings, and this path must match the one removed in
-        ' DisconnectFromSW.
-        iSwApp.AddMenuItem4(3, addinID, "図面QRコード作成ツール@コレクションキットR", 0, "DrawQRCode", "", TOOLNAME, "")
+        ' This path must match the one removed in DisconnectFromSW.
+        iSwApp.AddMenuItem4(swDocumentTypes_e.swDocDRAWING, addinID, "図面QRコード作成ツール@コレクションキットR", 0, "DrawQRCode", "", TOOLNAME, "")
 
         Ckit.g_AddinMenuSW = 1
         ' The shared menu may already hold these items. Finding "ライセンス返却" there skips adding all
