@@ -42,7 +42,7 @@ Public Class CreateQRCodeForm
         Me.swApp = swApp
         Me.swAddin = swAddin
         Me.ModelSelectIndex = ModelSelectIndex
-        AddHandler Shown, AddressOf Form1_Load
+        AddHandler Shown, AddressOf CreateQRCodeForm_Shown
         ' If Btn_Exec_Click also carries a Handles clause, it runs twice per click.
         AddHandler Btn_Exec.Click, AddressOf Btn_Exec_Click
     End Sub
@@ -624,7 +624,7 @@ Public Class CreateQRCodeForm
     ''' The dialog's start, on Shown: the saved settings go into the controls, the drawing's
     ''' referenced models into the model list, then the values are listed and the preview drawn.
     ''' </summary>
-    Private Sub Form1_Load(sender As Object, e As EventArgs)
+    Private Sub CreateQRCodeForm_Shown(sender As Object, e As EventArgs)
         Dim Flag As Boolean
 
         FormLoadFlag = True
