@@ -448,19 +448,17 @@ Public Class CreateQRCodeForm
                     MessageBox.Show(PropSettingPath & "の読み込みに失敗しました。", "図面QRコード作成ツール")
                     Me.Close()
                 End If
-                Dim tmp As New SettingDataClass
+                SettingData = New SettingDataClass
                 If RB_Draw.Checked Then
-                    tmp.PropertySource = enumPropertySource.EnumPropertySource_2DDrawing
+                    SettingData.PropertySource = enumPropertySource.EnumPropertySource_2DDrawing
                 Else
-                    tmp.PropertySource = enumPropertySource.EnumPropertySource_3DModel
+                    SettingData.PropertySource = enumPropertySource.EnumPropertySource_3DModel
                 End If
                 If RB_CustumInfo.Checked Then
-                    tmp.PropertyType = enumPropertyType.EnumPropertyType_UserDefinedProperty
+                    SettingData.PropertyType = enumPropertyType.EnumPropertyType_UserDefinedProperty
                 Else
-                    tmp.PropertyType = enumPropertyType.EnumPropertyType_ConfigurationProperty
+                    SettingData.PropertyType = enumPropertyType.EnumPropertyType_ConfigurationProperty
                 End If
-                SettingData = tmp
-                tmp = Nothing
             End If
 
             If SettingData IsNot Nothing Then
