@@ -16,8 +16,6 @@ Partial Public Class CreateQRCodeInsertForm
     Dim WithEvents swAppEvents As SldWorks
     Dim WithEvents swDrawEvents As DrawingDoc
 
-    ''フィールドは必要に応じて追加（※すべては無理！）
-
     Private Sub Form_Ins_KeyDown(sender As Object, e As KeyEventArgs) Handles Me.KeyDown
         ''エスケープボタンでフォームを閉じる
         If e.KeyData = Keys.Escape Then
@@ -45,7 +43,6 @@ Partial Public Class CreateQRCodeInsertForm
         ''ローカル変数の初期化
         Me.swApp = swApp
         Me.QRCodeText = QRCodeText
-        Me.BMPFile = Me.BMPFile
         Me.CodeSize = CodeSize
         Me.SheetScale = SheetScale
         Me.swAddin = swAddin
