@@ -1,4 +1,4 @@
-' The start: a short host that does SolidWorks' part, and no more, with the stand-in SolidWorks
+' A short host that does SolidWorks' part, and no more, with the stand-in SolidWorks
 ' from stubs/. Without arguments or with a revision ("32.0.0" by default) it loads the add-in as
 ' SolidWorks does at start-up; --register and --unregister do what COM registration does.
 Imports System.Reflection

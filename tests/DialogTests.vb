@@ -1,4 +1,4 @@
-''' <summary>The jobs behind the licence check: the dialogs created as DrawQRCode creates them.</summary>
+''' <summary>The dialogs behind the licence check, created as DrawQRCode creates them.</summary>
 <Collection("UI")>
 Public Class DialogTests
     Private ReadOnly App As SldWorks = NewApp()

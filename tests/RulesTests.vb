@@ -1,4 +1,4 @@
-''' <summary>The rules that the jobs rest on, in Module_SWDrawQRCode and the dialogs.</summary>
+''' <summary>The rules that the dialogs rest on, in Module_SWDrawQRCode and the dialogs themselves.</summary>
 <Collection("UI")>
 Public Class RulesTests
     Private ReadOnly App As SldWorks = NewApp()
